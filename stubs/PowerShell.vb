@@ -62,6 +62,7 @@ Namespace System.Management.Automation
     ''' and expressions. A script block is kept as text and parsed again for each item.
     ''' </summary>
     Friend Class ScriptLine
+        Private Const IisBindingsPath As String = "^iis:\\sslbindings\\(.+)$"
         Private ReadOnly msText As String
         Private ReadOnly moVariables As Dictionary(Of String, Object)
         Private miPos As Integer
@@ -316,7 +317,7 @@ Namespace System.Management.Automation
                     oStore.Close()
                 End Try
             End If
-            Dim oIisPath As Match = Regex.Match(sPath, "^iis:\\sslbindings\\(.+)$", RegexOptions.IgnoreCase)
+            Dim oIisPath As Match = Regex.Match(sPath, IisBindingsPath, RegexOptions.IgnoreCase)
             If oIisPath.Success Then
                 Return ReadBindings().Where(Function(b) LCase(b.Key) Like LCase(oIisPath.Groups(1).Value)).
                     Select(Function(b) New PSObject(b)).ToArray
@@ -338,7 +339,7 @@ Namespace System.Management.Automation
         End Sub
 
         Private Shared Sub NewBinding(sPath As String, oCertificate As Object)
-            Dim sAddress As String = Regex.Match(sPath, "^iis:\\sslbindings\\(.+)$", RegexOptions.IgnoreCase).Groups(1).Value
+            Dim sAddress As String = Regex.Match(sPath, IisBindingsPath, RegexOptions.IgnoreCase).Groups(1).Value
             Dim oBindings As Dictionary(Of String, String) = ReadBindings()
             If sAddress = "" Then Throw New NotSupportedException("Unknown path " & sPath)
             If oBindings.ContainsKey(sAddress) Then Throw New InvalidOperationException("A binding for " & sAddress & " already exists")

@@ -73,7 +73,8 @@ Public MustInherit Class FormTest
     End Sub
 
     ''' <summary>
-    ''' Puts a certificate into LocalMachine\My, as an administrator would, and returns it.
+    ''' Puts a certificate file (.pfx or certificate alone) into LocalMachine\My, as an administrator
+    ''' would, and returns it.
     ''' </summary>
     Protected Function AddToStore(sFile As String) As X509Certificate2
         Dim oCert As New X509Certificate2(sFile, Password)

@@ -34,30 +34,20 @@ Public Class JobTests
 
     <Fact>
     Public Sub TheListShowsTheStoreColouredByExpirationOldestFirst()
-        Dim oExpired As New X509Certificate2(ProgramFile("expired.pem"))
-        Dim oStore As New X509Store(StoreName.My, StoreLocation.LocalMachine)
-        oStore.Open(OpenFlags.ReadWrite)
-        oStore.Add(oExpired)
-        oStore.Close()
+        Dim oExpired As X509Certificate2 = AddToStore(ProgramFile("expired.pem"))
         Dim oSoon As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Soon Test", 10))
         Dim oLater As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Later Test", 400))
-        Try
-            OpenForm()
-            Assert.Equal("ApplyCert Expired Test", ListItem(oExpired.Thumbprint).Text)
-            Assert.Equal(Drawing.Color.LightPink, ListItem(oExpired.Thumbprint).SubItems(2).BackColor)
-            Assert.Equal(Drawing.Color.Yellow, ListItem(oSoon.Thumbprint).SubItems(2).BackColor)
-            Assert.Equal(Drawing.SystemColors.Window, ListItem(oLater.Thumbprint).SubItems(2).BackColor)
-            Dim sExpirations As String() = Form.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).ToArray
-            Assert.Equal(sExpirations.OrderBy(Function(s) s, StringComparer.Ordinal), sExpirations)
+        OpenForm()
+        Assert.Equal("ApplyCert Expired Test", ListItem(oExpired.Thumbprint).Text)
+        Assert.Equal(Drawing.Color.LightPink, ListItem(oExpired.Thumbprint).SubItems(2).BackColor)
+        Assert.Equal(Drawing.Color.Yellow, ListItem(oSoon.Thumbprint).SubItems(2).BackColor)
+        Assert.Equal(Drawing.SystemColors.Window, ListItem(oLater.Thumbprint).SubItems(2).BackColor)
+        Dim sExpirations As String() = Form.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).ToArray
+        Assert.Equal(sExpirations.OrderBy(Function(s) s, StringComparer.Ordinal), sExpirations)
 
-            Dim oAdded As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Added Test", 100))
-            Form.ReLoadListToolStripMenuItem.PerformClick()
-            Assert.NotNull(ListItem(oAdded.Thumbprint))
-        Finally
-            oStore.Open(OpenFlags.ReadWrite)
-            oStore.Remove(oExpired)
-            oStore.Close()
-        End Try
+        Dim oAdded As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Added Test", 100))
+        Form.ReLoadListToolStripMenuItem.PerformClick()
+        Assert.NotNull(ListItem(oAdded.Thumbprint))
     End Sub
 
     <Fact>
