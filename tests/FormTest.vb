@@ -18,7 +18,7 @@ Public MustInherit Class FormTest
     Protected Sub New()
         IO.Directory.CreateDirectory(TempFolder)
         For Each sFile As String In ProgramFiles
-            Dim sPath As String = ProgramFile(sFile)
+            Dim sPath As String = ProgramFilePath(sFile)
             moSaved(sFile) = If(IO.File.Exists(sPath), IO.File.ReadAllBytes(sPath), Nothing)
             If sFile <> "iis/Sites.txt" Then IO.File.Delete(sPath)
         Next
@@ -28,9 +28,9 @@ Public MustInherit Class FormTest
         If Form IsNot Nothing Then Form.Dispose()
         For Each oSaved As KeyValuePair(Of String, Byte()) In moSaved
             If oSaved.Value Is Nothing Then
-                IO.File.Delete(ProgramFile(oSaved.Key))
+                IO.File.Delete(ProgramFilePath(oSaved.Key))
             Else
-                IO.File.WriteAllBytes(ProgramFile(oSaved.Key), oSaved.Value)
+                IO.File.WriteAllBytes(ProgramFilePath(oSaved.Key), oSaved.Value)
             End If
         Next
         Dim oStore As New X509Store(StoreName.My, StoreLocation.LocalMachine)
@@ -42,12 +42,8 @@ Public MustInherit Class FormTest
         IO.Directory.Delete(TempFolder, True)
     End Sub
 
-    Protected Shared Function ProgramFile(sName As String) As String
-        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName)
-    End Function
-
-    Protected Shared Function ReadProgramFile(sName As String) As String
-        Return If(IO.File.Exists(ProgramFile(sName)), IO.File.ReadAllText(ProgramFile(sName)), "")
+    Protected Shared Function ReadProgramFilePath(sName As String) As String
+        Return If(IO.File.Exists(ProgramFilePath(sName)), IO.File.ReadAllText(ProgramFilePath(sName)), "")
     End Function
 
     ''' <summary>

@@ -10,7 +10,7 @@ Public Class JobTests
         Assert.Equal("ApplyCert, v.1.0.0.0", Form.Text)
         Assert.Equal("C:\Certificates", Form.txtTargetFolder.Text)
         Assert.Equal("", Form.txtCertificatePassword.Text)
-        Assert.Equal("", ReadProgramFile("ErrorLog.txt"))
+        Assert.Equal("", ReadProgramFilePath("ErrorLog.txt"))
     End Sub
 
     <Fact>
@@ -22,7 +22,7 @@ Public Class JobTests
         Form.txtCertificatePath.Text = sPfx
         Form.txtHostName.Text = "www.applycert.test"
         Form.Close()
-        Assert.DoesNotContain(Password, ReadProgramFile("ApplyCert.ini"))
+        Assert.DoesNotContain(Password, ReadProgramFilePath("ApplyCert.ini"))
 
         OpenForm()
         Assert.Equal(TempFolder, Form.txtTargetFolder.Text)
@@ -34,7 +34,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub TheListShowsTheStoreColouredByExpirationOldestFirst()
-        Dim oExpired As X509Certificate2 = AddToStore(ProgramFile("expired.pem"))
+        Dim oExpired As X509Certificate2 = AddToStore(ProgramFilePath("expired.pem"))
         Dim oSoon As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Soon Test", 10))
         Dim oLater As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Later Test", 400))
         OpenForm()
@@ -111,13 +111,13 @@ Public Class JobTests
     <Fact>
     Public Sub BindReplacesThePort443BindingWithTheNewThumbprint()
         Dim oCert As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Bind Test", 400))
-        IO.File.WriteAllLines(ProgramFile("iis/SslBindings.txt"), {"*!443" & vbTab & "OLD", "*!8443" & vbTab & "OTHER"})
+        IO.File.WriteAllLines(ProgramFilePath("iis/SslBindings.txt"), {"*!443" & vbTab & "OLD", "*!8443" & vbTab & "OTHER"})
         OpenForm()
         Form.txtHostName.Text = "www.applycert.test"
         Form.txtNewThumbprint.Text = oCert.Thumbprint
         WaitForTimer()
         Form.cmdBind.PerformClick()
-        Dim sBindings As String() = IO.File.ReadAllLines(ProgramFile("iis/SslBindings.txt"))
+        Dim sBindings As String() = IO.File.ReadAllLines(ProgramFilePath("iis/SslBindings.txt"))
         Array.Sort(sBindings, StringComparer.Ordinal)
         Assert.Equal({"*!443" & vbTab & oCert.Thumbprint, "*!8443" & vbTab & "OTHER"}, sBindings)
     End Sub
@@ -128,7 +128,7 @@ Public Class JobTests
         OpenForm()
         ListItem(oCert.Thumbprint).Selected = True
         Form.BindToThisCertificateToolStripMenuItem.PerformClick()
-        Assert.Equal({"*!443" & vbTab & oCert.Thumbprint}, IO.File.ReadAllLines(ProgramFile("iis/SslBindings.txt")))
+        Assert.Equal({"*!443" & vbTab & oCert.Thumbprint}, IO.File.ReadAllLines(ProgramFilePath("iis/SslBindings.txt")))
     End Sub
 
     <Fact>
@@ -141,8 +141,8 @@ Public Class JobTests
         Form.ExportToTargetFolderToolStripMenuItem.PerformClick()
         Dim oExported As New X509Certificate2(IO.Path.Combine(TempFolder, "$.applycert.test.pfx"), Password)
         Assert.Equal(oCert.Thumbprint, oExported.Thumbprint)
-        Assert.Contains("$exportPassword", ReadProgramFile("ProgramLog.txt"))
-        Assert.DoesNotContain(Password, ReadProgramFile("ProgramLog.txt"))
+        Assert.Contains("$exportPassword", ReadProgramFilePath("ProgramLog.txt"))
+        Assert.DoesNotContain(Password, ReadProgramFilePath("ProgramLog.txt"))
     End Sub
 
     <Fact>
@@ -158,7 +158,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub TheSiteListHoldsTheIisSitesWithDefaultWebSiteChosen()
-        IO.File.WriteAllLines(ProgramFile("iis/Sites.txt"), {"Intranet", "Default Web Site"})
+        IO.File.WriteAllLines(ProgramFilePath("iis/Sites.txt"), {"Intranet", "Default Web Site"})
         OpenForm()
         Assert.Equal({"Intranet", "Default Web Site"}, Form.cboIisSite.Items.Cast(Of String))
         Assert.Equal("Default Web Site", Form.cboIisSite.Text)
