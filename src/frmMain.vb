@@ -88,11 +88,13 @@ Public Class frmMain
             Dim ps As PowerShell = PowerShell.Create()
             Dim _tscript As StringBuilder = New StringBuilder
 
-            _tscript.AppendLine("$cert = (Get-ChildItem -Path Cert:LocalMachine\MY)")
+            ' @( ) keeps $cert an array when the store holds a single certificate, or none.
+            _tscript.AppendLine("$cert = @(Get-ChildItem -Path Cert:LocalMachine\MY)")
             ps.AddScript(_tscript.ToString())
             ps.Invoke()
 
             Dim MyCert As Object = ps.Runspace.SessionStateProxy.GetVariable("cert")
+            ps.Dispose()
 
             For Each Results As PSObject In MyCert
                 Dim lvi As New ListViewItem
@@ -258,6 +260,7 @@ Public Class frmMain
                 _tscript.AppendLine(sScript)
                 ps.AddScript(_tscript.ToString())
                 ps.Invoke()
+                ps.Dispose()
             Next
 
 
@@ -294,9 +297,10 @@ Public Class frmMain
             ps.Runspace.SessionStateProxy.SetVariable("certPath", txtCertificatePath.Text)
             ps.Runspace.SessionStateProxy.SetVariable("certPass", txtCertificatePassword.Text)
             _tscript.AppendLine("$pfx = New-Object System.Security.Cryptography.X509Certificates.X509Certificate2")
-            ' PersistKeySet keeps the key in the store after this object is released. Exportable
+            ' PersistKeySet keeps the key in the store after this object is released, and
+            ' MachineKeySet puts it in the machine's key store, where IIS can read it. Exportable
             ' allows a later export of it.
-            _tscript.AppendLine("$pfx.Import($certPath,$certPass,""Exportable,PersistKeySet"")")
+            _tscript.AppendLine("$pfx.Import($certPath,$certPass,""Exportable,PersistKeySet,MachineKeySet"")")
             _tscript.AppendLine("$store = New-Object System.Security.Cryptography.X509Certificates.X509Store(""My"",""LocalMachine"")")
             ' MaxAllowed opens with the highest access the process holds. Adding to
             ' LocalMachine\My needs administrator rights.

@@ -30,6 +30,8 @@ Namespace System.Management.Automation
     End Class
 
     Public Class PowerShell
+        Implements IDisposable
+
         Private ReadOnly moScript As New Text.StringBuilder
 
         Public ReadOnly Property Runspace As New Runspace
@@ -54,6 +56,13 @@ Namespace System.Management.Automation
                     Throw New InvalidOperationException("Script line " & (i + 1) & " (" & sLines(i).Trim & "): " & ex.Message, ex)
                 End Try
             Next
+        End Sub
+
+        ''' <summary>
+        ''' Releases the runspace's variables, as closing the runspace does.
+        ''' </summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Runspace.SessionStateProxy.Variables.Clear()
         End Sub
     End Class
 
@@ -106,8 +115,10 @@ Namespace System.Management.Automation
 
         Private Function Element(oInput As List(Of Object)) As Object
             SkipSpaces()
-            If "$'""([".IndexOf(Peek()) >= 0 Then Return Expression()
-            Return Command(oInput)
+            If "$'""([@".IndexOf(Peek()) >= 0 Then Return Expression()
+            ' As in PowerShell, a command's output of one item is that item, and of none $null.
+            Dim oOutput As List(Of Object) = Items(Command(oInput))
+            Return If(oOutput.Count > 1, oOutput.ToArray, oOutput.FirstOrDefault)
         End Function
 
         Private Function Command(oInput As List(Of Object)) As Object
@@ -200,6 +211,11 @@ Namespace System.Management.Automation
                         End While
                         oValue = oList.ToArray
                     End If
+                    Expect(")"c)
+                Case "@"c
+                    ' @( ) gives its output as an array, whatever its count.
+                    miPos += 2
+                    oValue = Items(Pipeline()).ToArray
                     Expect(")"c)
                 Case "["c
                     Dim iEnd As Integer = msText.IndexOf("]"c, miPos)

@@ -34,20 +34,19 @@ Public Class JobTests
 
     <Fact>
     Public Sub TheListShowsTheStoreColouredByExpirationOldestFirst()
+        ' A store holding a single certificate.
         Dim oExpired As X509Certificate2 = AddToStore(ProgramFilePath("expired.pem"))
-        Dim oSoon As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Soon Test", 10))
-        Dim oLater As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Later Test", 400))
         OpenForm()
         Assert.Equal("ApplyCert Expired Test", ListItem(oExpired.Thumbprint).Text)
         Assert.Equal(Drawing.Color.LightPink, ListItem(oExpired.Thumbprint).SubItems(2).BackColor)
+
+        Dim oSoon As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Soon Test", 10))
+        Dim oLater As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Later Test", 400))
+        Form.ReLoadListToolStripMenuItem.PerformClick()
         Assert.Equal(Drawing.Color.Yellow, ListItem(oSoon.Thumbprint).SubItems(2).BackColor)
         Assert.Equal(Drawing.SystemColors.Window, ListItem(oLater.Thumbprint).SubItems(2).BackColor)
         Dim sExpirations As String() = Form.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(2).Text).ToArray
         Assert.Equal(sExpirations.OrderBy(Function(s) s, StringComparer.Ordinal), sExpirations)
-
-        Dim oAdded As X509Certificate2 = AddToStore(MakeCertificate("ApplyCert Added Test", 100))
-        Form.ReLoadListToolStripMenuItem.PerformClick()
-        Assert.NotNull(ListItem(oAdded.Thumbprint))
     End Sub
 
     <Fact>
