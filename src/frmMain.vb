@@ -103,7 +103,7 @@ Public Class frmMain
                 lvi.UseItemStyleForSubItems = False
                 ' Replace removes every "CN=", not just the first, so "CN=host, O=Org" becomes
                 ' "host, O=Org".
-                lvi.Text = Results.BaseObject.Subject.ToString.Replace("CN=", "") '(ListCol.Subject)
+                lvi.Text = Results.BaseObject.Subject.Replace("CN=", "") '(ListCol.Subject)
 
                 lvi.SubItems.Add(Results.BaseObject.Issuer) '(ListCol.Issuer)
 
@@ -196,17 +196,15 @@ Public Class frmMain
                     sCertPath = sTempCertPath
                 End If
 
-                Dim sFile As String = sCertPath
-
                 ' A wrong password or unreadable file throws here. The function then returns False
                 ' with the three labels left empty.
-                Dim cert = New System.Security.Cryptography.X509Certificates.X509Certificate2(sFile,
+                Dim cert = New System.Security.Cryptography.X509Certificates.X509Certificate2(sCertPath,
                              txtCertificatePassword.Text,
                              System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet)
 
                 lblCertExpiration.Text = cert.GetExpirationDateString
-                lblCertIssuer.Text = cert.GetIssuerName.ToString
-                lblCertSubject.Text = cert.Subject.ToString
+                lblCertIssuer.Text = cert.GetIssuerName
+                lblCertSubject.Text = cert.Subject
 
                 ReadCertFile = True
             End If
